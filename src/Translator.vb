@@ -34,10 +34,13 @@ Public Class Translator
         'Create an object to deserialise the result
         Dim DeserialisedResult As New DataContractSerializer(text.GetType())
         'Read the result set.  Note:  result is serialised as XML
-        Dim result As String = DeserialisedResult.ReadObject(Stream)
-
-        'Close the stream
-        Stream.Close()
+        Dim result As String
+        Try
+            result = DeserialisedResult.ReadObject(Stream)
+        Finally
+            'Close the stream, which releases the connection, even if reading fails
+            Stream.Close()
+        End Try
         Return result
     End Function
 
