@@ -32,11 +32,11 @@ Public Class Translator
         Dim Stream As Stream = Response.GetResponseStream()
 
         'Create an object to deserialise the result
-        Dim DeserialisedResult As New DataContractSerializer(text.GetType())
+        Dim Serializer As New DataContractSerializer(text.GetType())
         'Read the result set.  Note:  result is serialised as XML
         Dim result As String
         Try
-            result = DeserialisedResult.ReadObject(Stream)
+            result = Serializer.ReadObject(Stream)
         Finally
             'Close the stream, which releases the connection, even if reading fails
             Stream.Close()
