@@ -27,12 +27,12 @@ Public Class Translator
         Dim request As HttpWebRequest = HttpWebRequest.Create(query)
         ' An error status from the service is thrown here as a WebException.
         Dim Response As WebResponse = request.GetResponse()
-        ' Built for String, the type of text, so the body must hold one serialized string;
+        ' Built for String, so the body must hold one serialized string;
         ' anything else makes ReadObject throw.
         Dim Stream As Stream = Response.GetResponseStream()
 
         'Create an object to deserialise the result
-        Dim Serializer As New DataContractSerializer(text.GetType())
+        Dim Serializer As New DataContractSerializer(GetType(String))
         'Read the result set.  Note:  result is serialised as XML
         Dim result As String
         Try
